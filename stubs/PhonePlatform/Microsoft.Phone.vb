@@ -1,0 +1,145 @@
+' Stand-in for the Windows Phone 7.1 platform (Microsoft.Phone: pages, the frame, the application service and the
+' app bar): the members the app and its XAML use.
+Imports System.Windows
+Imports System.Windows.Navigation
+
+Namespace Microsoft.Phone.Controls
+
+    Public Class PhoneApplicationPage
+        Inherits FrameworkElement
+        Public ReadOnly Property NavigationContext As New NavigationContext()
+        ' The frame that shows the page navigates for it.
+        Public Property NavigationService As PhoneApplicationFrame
+        Public Property ApplicationBar As Shell.ApplicationBar
+
+        Protected Friend Overridable Sub OnNavigatedTo(e As NavigationEventArgs)
+        End Sub
+
+        Protected Friend Overridable Sub OnNavigatedFrom(e As NavigationEventArgs)
+        End Sub
+    End Class
+
+    ' Navigates to "/X.xaml?key=value": makes the page whose XAML is X.xaml and keeps the pages before it for GoBack.
+    Public Class PhoneApplicationFrame
+        Inherits FrameworkElement
+        ' The frame the app made, which the phone navigates to the start page.
+        Friend Shared Made As PhoneApplicationFrame
+        Private ReadOnly pages As New Stack(Of PhoneApplicationPage)
+        Public Event Navigated As EventHandler(Of NavigationEventArgs)
+        Public Event NavigationFailed As EventHandler(Of NavigationFailedEventArgs)
+
+        Public Sub New()
+            Made = Me
+        End Sub
+
+        Public ReadOnly Property Content As PhoneApplicationPage
+            Get
+                Return pages.Peek()
+            End Get
+        End Property
+
+        Public ReadOnly Property CanGoBack As Boolean
+            Get
+                Return pages.Count > 1
+            End Get
+        End Property
+
+        Public Function Navigate(source As Uri) As Boolean
+            Dim parts = source.OriginalString.Split("?"c)
+            Dim type = XamlLoader.ClassOf(Application.Current.GetType().Assembly, parts(0).TrimStart("/"c))
+            If type Is Nothing Then
+                RaiseEvent NavigationFailed(Me, New NavigationFailedEventArgs())
+                Return False
+            End If
+            Dim page = CType(Activator.CreateInstance(type), PhoneApplicationPage)
+            page.NavigationService = Me
+            For Each pair In parts.Skip(1).SelectMany(Function(query) query.Split("&"c))
+                page.NavigationContext.QueryString(pair.Split("="c)(0)) = pair.Split("="c)(1)
+            Next
+            If pages.Count > 0 Then pages.Peek().OnNavigatedFrom(New NavigationEventArgs())
+            pages.Push(page)
+            Show()
+            Return True
+        End Function
+
+        Public Sub GoBack()
+            pages.Pop().OnNavigatedFrom(New NavigationEventArgs())
+            Show()
+        End Sub
+
+        Private Sub Show()
+            Dim e As New NavigationEventArgs()
+            RaiseEvent Navigated(Me, e)
+            Content.OnNavigatedTo(e)
+            Content.RaiseLoaded()
+        End Sub
+    End Class
+End Namespace
+
+Namespace Microsoft.Phone.Shell
+
+    Public Enum IdleDetectionMode
+        Enabled
+        Disabled
+    End Enum
+
+    Public Class PhoneApplicationService
+        Public Shared Property Current As PhoneApplicationService
+        Public ReadOnly Property State As New Dictionary(Of String, Object)
+        Public Property UserIdleDetectionMode As IdleDetectionMode
+        Public Event Launching As EventHandler(Of LaunchingEventArgs)
+        Public Event Activated As EventHandler(Of ActivatedEventArgs)
+        Public Event Deactivated As EventHandler(Of DeactivatedEventArgs)
+        Public Event Closing As EventHandler(Of ClosingEventArgs)
+
+        Public Sub New()
+            Current = Me
+        End Sub
+
+        Friend Sub RaiseLaunching()
+            RaiseEvent Launching(Me, New LaunchingEventArgs())
+        End Sub
+
+        Friend Sub RaiseActivated()
+            RaiseEvent Activated(Me, New ActivatedEventArgs())
+        End Sub
+
+        Friend Sub RaiseDeactivated()
+            RaiseEvent Deactivated(Me, New DeactivatedEventArgs())
+        End Sub
+
+        Friend Sub RaiseClosing()
+            RaiseEvent Closing(Me, New ClosingEventArgs())
+        End Sub
+    End Class
+
+    Public Class LaunchingEventArgs
+        Inherits EventArgs
+    End Class
+
+    Public Class ActivatedEventArgs
+        Inherits EventArgs
+    End Class
+
+    Public Class DeactivatedEventArgs
+        Inherits EventArgs
+    End Class
+
+    Public Class ClosingEventArgs
+        Inherits EventArgs
+    End Class
+
+    Public Class ApplicationBar
+        Public ReadOnly Property Buttons As New List(Of ApplicationBarIconButton)
+    End Class
+
+    Public Class ApplicationBarIconButton
+        Public Property IconUri As Uri
+        Public Property Text As String
+        Public Event Click As EventHandler
+
+        Friend Sub Tap()
+            RaiseEvent Click(Me, EventArgs.Empty)
+        End Sub
+    End Class
+End Namespace

@@ -51,7 +51,14 @@ Namespace PhonePlatform
                     Dim button = frame.Content.ApplicationBar?.Buttons.FirstOrDefault(Function(b) b.Text = command.Substring(3).Trim())
                     If button IsNot Nothing Then act = AddressOf button.Tap
                 Case "back"
-                    act = Sub() If frame.CanGoBack Then frame.GoBack() Else service.RaiseClosing() : Closed = True
+                    act = Sub()
+                              If frame.CanGoBack Then
+                                  frame.GoBack()
+                              Else
+                                  service.RaiseClosing()
+                                  Closed = True
+                              End If
+                          End Sub
                 Case "home"
                     act = Sub()
                               service.RaiseDeactivated()
@@ -71,7 +78,10 @@ Namespace PhonePlatform
                 If TypeOf ex Is TargetInvocationException Then ex = ex.InnerException
                 Dim e As New ApplicationUnhandledExceptionEventArgs()
                 Application.Current?.RaiseUnhandledException(e)
-                If Not e.Handled Then Closed = True : Return "app closed: " & ex.GetType().Name & ": " & ex.Message & vbLf
+                If Not e.Handled Then
+                    Closed = True
+                    Return "app closed: " & ex.GetType().Name & ": " & ex.Message & vbLf
+                End If
             End Try
             Return If(Closed, "app closed" & vbLf, Print())
         End Function

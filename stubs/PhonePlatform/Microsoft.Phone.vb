@@ -53,8 +53,8 @@ Namespace Microsoft.Phone.Controls
             End If
             Dim page = CType(Activator.CreateInstance(type), PhoneApplicationPage)
             page.NavigationService = Me
-            For Each pair In parts.Skip(1).SelectMany(Function(query) query.Split("&"c))
-                page.NavigationContext.QueryString(pair.Split("="c)(0)) = pair.Split("="c)(1)
+            For Each pair In parts.Skip(1).SelectMany(Function(query) query.Split("&"c)).Select(Function(p) p.Split("="c, 2))
+                page.NavigationContext.QueryString(pair(0)) = pair(1)
             Next
             If pages.Count > 0 Then pages.Peek().OnNavigatedFrom(New NavigationEventArgs())
             pages.Push(page)

@@ -25,6 +25,8 @@ Namespace Microsoft.Phone.Controls
         ' The frame the app made, which the phone navigates to the start page.
         Friend Shared Made As PhoneApplicationFrame
         Private ReadOnly pages As New Stack(Of PhoneApplicationPage)
+        ' The address of each page on the stack, which the phone keeps when it tombstones the app.
+        Friend ReadOnly Sources As New Stack(Of Uri)
         Public Event Navigated As EventHandler(Of NavigationEventArgs)
         Public Event NavigationFailed As EventHandler(Of NavigationFailedEventArgs)
 
@@ -45,27 +47,49 @@ Namespace Microsoft.Phone.Controls
         End Property
 
         Public Function Navigate(source As Uri) As Boolean
-            Dim parts = source.OriginalString.Split("?"c)
-            Dim type = XamlLoader.ClassOf(Application.Current.GetType().Assembly, parts(0).TrimStart("/"c))
-            If type Is Nothing Then
-                RaiseEvent NavigationFailed(Me, New NavigationFailedEventArgs())
-                Return False
-            End If
-            Dim page = CType(Activator.CreateInstance(type), PhoneApplicationPage)
-            page.NavigationService = Me
-            For Each pair In parts.Skip(1).SelectMany(Function(query) query.Split("&"c)).Select(Function(p) p.Split("="c, 2))
-                page.NavigationContext.QueryString(pair(0)) = pair(1)
-            Next
-            If pages.Count > 0 Then pages.Peek().OnNavigatedFrom(New NavigationEventArgs())
+            Dim page = Make(source)
+            If page Is Nothing Then Return False
+            If pages.Count > 0 Then pages.Peek()?.OnNavigatedFrom(New NavigationEventArgs())
             pages.Push(page)
+            Sources.Push(source)
             Show()
             Return True
         End Function
 
         Public Sub GoBack()
             pages.Pop().OnNavigatedFrom(New NavigationEventArgs())
+            Sources.Pop()
+            If pages.Peek() Is Nothing Then
+                pages.Pop()
+                pages.Push(Make(Sources.Peek()))
+            End If
             Show()
         End Sub
+
+        ' Resumed after tombstoning: shows the last of the pages the app had, and makes each of the others when Back
+        ' reaches it.
+        Friend Sub Restore(addresses As Uri())
+            For Each address In addresses.SkipLast(1)
+                pages.Push(Nothing)
+                Sources.Push(address)
+            Next
+            Navigate(addresses.Last())
+        End Sub
+
+        Private Function Make(source As Uri) As PhoneApplicationPage
+            Dim parts = source.OriginalString.Split("?"c)
+            Dim type = XamlLoader.ClassOf(Application.Current.GetType().Assembly, parts(0).TrimStart("/"c))
+            If type Is Nothing Then
+                RaiseEvent NavigationFailed(Me, New NavigationFailedEventArgs())
+                Return Nothing
+            End If
+            Dim page = CType(Activator.CreateInstance(type), PhoneApplicationPage)
+            page.NavigationService = Me
+            For Each pair In parts.Skip(1).SelectMany(Function(query) query.Split("&"c)).Select(Function(p) p.Split("="c, 2))
+                page.NavigationContext.QueryString(pair(0)) = pair(1)
+            Next
+            Return page
+        End Function
 
         Private Sub Show()
             Dim e As New NavigationEventArgs()

@@ -14,29 +14,49 @@ Namespace PhonePlatform
         Public Property Closed As Boolean
         ' What the phone shows now.
         Public Property Screen As String
+        Private ReadOnly App As Assembly
+        ' The phone of the app's next process, once this one is tombstoned; it takes the commands from then on.
+        Private Resumed As Object
 
         ' On the phone each start of the app is a process of its own. Here a load context of its own gives the app and
         ' this platform fresh shared state; the phone returned lives in that context, so its caller binds late.
-        Public Shared Function Start(app As Assembly, Optional activated As Boolean = False) As Object
+        ' A tombstoned app resumes with the addresses of its pages and its service State.
+        Public Shared Function Start(app As Assembly, Optional activated As Boolean = False, Optional pages As Uri() = Nothing,
+                                     Optional state As Dictionary(Of String, Object) = Nothing) As Object
             Dim process As New AppProcess()
             Return process.Platform.CreateInstance(GetType(Phone).FullName, False, BindingFlags.Instance Or BindingFlags.NonPublic,
-                Nothing, {process.LoadFromAssemblyPath(app.Location), activated}, Nothing, Nothing)
+                Nothing, {process.LoadFromAssemblyPath(app.Location), activated, pages, state}, Nothing, Nothing)
         End Function
 
-        ' Makes the App, raises Launching (Activated when resumed after tombstoning), then shows the manifest's start page.
-        Private Sub New(app As Assembly, activated As Boolean)
+        ' Makes the App, raises Launching (Activated when resumed after tombstoning), then shows the manifest's start page,
+        ' or the page the app was tombstoned on.
+        Private Sub New(app As Assembly, activated As Boolean, pages As Uri(), state As Dictionary(Of String, Object))
+            Me.App = app
             Screen = Run(Sub()
                              Activator.CreateInstance(app.GetTypes().First(Function(t) t.IsSubclassOf(GetType(Application))))
+                             For Each pair In If(state, New Dictionary(Of String, Object))
+                                 PhoneApplicationService.Current.State(pair.Key) = pair.Value
+                             Next
                              If activated Then PhoneApplicationService.Current.RaiseActivated() Else PhoneApplicationService.Current.RaiseLaunching()
+                             If pages IsNot Nothing Then
+                                 PhoneApplicationFrame.Made.Restore(pages)
+                                 Return
+                             End If
                              Dim manifest = XDocument.Load(IO.Path.Combine(IO.Path.GetDirectoryName(app.Location), "Properties", "WMAppManifest.xml"))
                              Dim start = manifest.Descendants().First(Function(e) e.Name.LocalName = "DefaultTask").Attribute("NavigationPage").Value
                              PhoneApplicationFrame.Made.Navigate(New Uri("/" & start, UriKind.Relative))
                          End Sub)
         End Sub
 
-        ' One command: "select LIST N", "type TEXTBOX TEXT", "tap TEXT" (an app bar button), "back" or "home".
-        ' Returns the screen after it; a command that touches nothing changes nothing.
+        ' One command: "select LIST N", "type TEXTBOX TEXT", "tap TEXT" (an app bar button), "back", "home" or
+        ' "tombstone" (Start, the phone ends the app's process, and return). Returns the screen after it; a command that
+        ' touches nothing changes nothing.
         Public Function Send(command As String) As String
+            If Resumed IsNot Nothing Then
+                Screen = Resumed.Send(command)
+                Closed = Resumed.Closed
+                Return Screen
+            End If
             If Closed Then Return ""
             Dim words = command.Split(" "c, 3), index As Integer
             Dim frame = PhoneApplicationFrame.Made, service = PhoneApplicationService.Current
@@ -64,9 +84,18 @@ Namespace PhonePlatform
                               service.RaiseDeactivated()
                               service.RaiseActivated()
                           End Sub
+                Case "tombstone"
+                    act = Sub()
+                              service.RaiseDeactivated()
+                              Resumed = Start(App, True, frame.Sources.Reverse().ToArray(), service.State)
+                          End Sub
             End Select
             If act Is Nothing Then Return "nothing to " & command & vbLf
             Screen = Run(act)
+            If Resumed IsNot Nothing Then
+                Screen = Resumed.Screen
+                Closed = Resumed.Closed
+            End If
             Return Screen
         End Function
 

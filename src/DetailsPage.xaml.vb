@@ -19,7 +19,11 @@ Partial Public Class DetailsPage
             ' the value is not numeric.
             Dim index As Integer = Integer.Parse(selectedIndex)
             ' The position only matches the letter collection currently loaded in DicModel.
-            ' Loading another letter changes what each index refers to.
+            ' Loading another letter changes what each index refers to. After tombstoning DicModel is new
+            ' and holds no collection, so the letter ItemsPage stored in State is loaded again.
+            If App.DicModel.AllDictionaryItems Is Nothing Then
+                App.DicModel.LoadCollectionsFromDatabase(ChrW(AscW("a"c) + CInt(PhoneApplicationService.Current.State("cItemIndex"))))
+            End If
             DataContext = App.DicModel.AllDictionaryItems(index)
         End If
     End Sub

@@ -21,7 +21,8 @@ Partial Public Class SearchItemsPage
         End If
 
         ' The index is sent as text, and searchDetailsPage reads it from the same shared
-        ' collection.
+        ' collection. The search text is kept in State, so that the search can run again after tombstoning.
+        Microsoft.Phone.Shell.PhoneApplicationService.Current.State("cSearchText") = SearchText.Text
         NavigationService.Navigate(New Uri("/searchDetailsPage.xaml?selectedItem=" & SearchItemsListBox.SelectedIndex, UriKind.Relative))
 
         ' Reset selected index to -1 (no selection) 

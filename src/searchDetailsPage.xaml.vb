@@ -20,7 +20,11 @@ Partial Public Class searchDetailsPage
 
         If NavigationContext.QueryString.TryGetValue("selectedItem", selectedIndex) Then
             Dim index As Integer = Integer.Parse(selectedIndex)
-            ' This lookup relies on AllDictionaryItems not having been reloaded since the tap.
+            ' This lookup relies on AllDictionaryItems not having been reloaded since the tap. After
+            ' tombstoning DicModel holds no collection, so the search SearchItemsPage stored runs again.
+            If App.DicModel.AllDictionaryItems Is Nothing Then
+                App.DicModel.LoadCollectionsFromDatabase(Microsoft.Phone.Shell.PhoneApplicationService.Current.State("cSearchText"))
+            End If
             DataContext = App.DicModel.AllDictionaryItems(index)
         End If
     End Sub

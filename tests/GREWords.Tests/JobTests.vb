@@ -20,9 +20,17 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub ResumeAfterTombstoningLoadsTheLettersOnce()
+    Public Sub ResumeAfterTombstoningLoadsTheLettersOnceAndShowsTheWordAgain()
         Dim screen As String = Launch(activated:=True).Screen
         Assert.Contains("25. Z | From zealot to zodiac" & vbLf & "  app bar: search", screen)
+        Dim phone = Launch()
+        phone.Send("select MainListBox 1")
+        phone.Send("select ItemsListBox 1")
+        Assert.Contains("DetailsPage" & vbLf & "  word" & vbLf & "  buttress" & vbLf, phone.Send("tombstone"))
+        phone.Send("tap search")
+        phone.Send("type SearchText zo")
+        phone.Send("select SearchItemsListBox 0")
+        Assert.Contains("searchDetailsPage" & vbLf & "  word" & vbLf & "  zodiac" & vbLf, phone.Send("tombstone"))
     End Sub
 
     <Fact>

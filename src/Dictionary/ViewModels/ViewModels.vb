@@ -40,7 +40,7 @@ Namespace Dictionary.ViewModels
                 ' PropertyChanging is raised before the field changes and PropertyChanged after,
                 ' so LINQ to SQL can track the edit. Both are raised only when the value differs.
                 If _DictionaryItemId <> value Then
-                    NotifyPropertyChanging("DictionaryItemID")
+                    NotifyPropertyChanging("DictionaryItemId")
                     _DictionaryItemId = value
                     NotifyPropertyChanged("DictionaryItemId")
                 End If

@@ -51,8 +51,7 @@ Partial Public Class SearchItemsPage
         ' Count comes from the most recent load, so the message shows only when that load found
         ' nothing.
         If App.DicModel.AllDictionaryItems.Count = 0 Then
-            Dim strOuput As String = "Your word in not listed"
-            MessageBox.Show(strOuput, "Search Results", MessageBoxButton.OK)
+            MessageBox.Show("Your word in not listed", "Search Results", MessageBoxButton.OK)
         End If
     End Sub
 

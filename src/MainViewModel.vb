@@ -39,8 +39,7 @@ Public Class MainViewModel
 		End Get
 		Set(ByVal value As String)
 			' Assigning an equal string raises no notification.
-			If value.Equals(_sampleProperty) Then
-			Else
+			If Not value.Equals(_sampleProperty) Then
 				_sampleProperty = value
 				NotifyPropertyChanged("SampleProperty")
 			End If
